@@ -121,6 +121,7 @@ Public Class BBSIML
         lConnectionLog = "OTDConnectionLog_" + System.DateTime.Today.Day.ToString() + System.DateTime.Today.Month.ToString() + System.DateTime.Today.Year.ToString
 
         lFile.ReadSettingsParameters()
+        lFilePath = lFile.lFilepath
         DeleteBackUpLog()
         If lFile.lMembertype = "TM" Then
             lTradeMessageFile = "ITRTM_" + lFile.lMemberid + "_" + fnDate(System.DateTime.Today)
@@ -1667,7 +1668,7 @@ EndFun:
     End Sub
 
     Private Sub MesaageLogToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MesaageLogToolStripMenuItem.Click
-
+        MesaageLogToolStripMenuItem.Checked = Not MesaageLogToolStripMenuItem.Checked
     End Sub
 
     Private counter As Integer

@@ -49,7 +49,7 @@ Public Class ProxySettings
             objreader.Dispose()
             objreader.Close()
 
-            Dim files As FileStream = File.Open(FILE_PARAMETERS, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
+            Dim files As FileStream = System.IO.File.Open(FILE_PARAMETERS, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
             Dim sWrite As New StreamWriter(files)
 
 
