@@ -220,7 +220,7 @@ Public Class BBSIML
                     lFile.WriteInFile(lErrorFile, sr.ReadToEnd)
                 End Using
             End If
-            Dim lSocket As Socket = Nothing
+            Dim lSocket As New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
             Dim lClient As New TcpClient
 
             lClient.Client = lSocket
@@ -450,7 +450,7 @@ Public Class BBSIML
                     End If
 
                     If lRemoteData.StartsWith("700") Then
-                        lStatusMess = Trim(lRemoteData.Substring(4, 250)).ToString
+                        lStatusMess = Trim(Mid(lRemoteData, 5, 250)).ToString
                         UpdateStatusMess(lStatusMess, "1")
 
                         FileWrite(lLOG, lRemoteData, 3)
@@ -611,7 +611,7 @@ Public Class BBSIML
         Dim b As String
         Dim K As Integer
         On Error GoTo EndFun
-        For K = 1 To 30
+        For K = 1 To Len(mystring)
             b = Mid(mystring, K, 1)
             a = Asc(b)
             a = a - 10
@@ -634,10 +634,10 @@ EndFun:
         End If
         lData = lData + lNetWorkID.PadRight(5, " ") + "1.1" + "  "
         lRemoteWriteStream.WriteLine(lData)
-        lData = ""
-        lRemoteWriteStream.Close()
         lRemoteWriteStream.Flush()
+        lRemoteWriteStream.Close()
         FileWrite(lLOG, lData, 2)
+        lData = ""
     End Sub
     Delegate Sub BROADCASTMESSUPDATE(ByVal lstatusMessage As String)
     Delegate Sub ERRORLOG(ByVal lErrorMess As String)
@@ -1589,7 +1589,7 @@ EndFun:
                 UpdateStatusMess("Unable to Connect Remote Machine", "2")
                 FileWrite(lERROR, "Unable to Connect Remote Machine")
             End If
-        Catch ex As SocketException
+        Catch ex As Exception
             StopAllActivity("52", ex.ToString)
             FileWrite(lERROR, ex.ToString)
         End Try
@@ -1616,13 +1616,18 @@ EndFun:
     Dim count As Integer
 
     Public Sub CustomDownload(ByVal orderno As String)
-        If lTCPClientRemote.Connected Then
-            lRemoteWriteStream.WriteLine("9000~" + orderno + "~3.1" + "  ")
-            lRemoteWriteStream.Flush()
-        Else
-            UpdateStatusMess("Unable to Connect Remote Machine", "2")
-            FileWrite(lERROR, "Unable to Connect Remote Machine")
-        End If
+        Try
+            If lTCPClientRemote.Connected Then
+                lRemoteWriteStream.WriteLine("9000~" + orderno + "~3.1" + "  ")
+                lRemoteWriteStream.Flush()
+            Else
+                UpdateStatusMess("Unable to Connect Remote Machine", "2")
+                FileWrite(lERROR, "Unable to Connect Remote Machine")
+            End If
+        Catch ex As Exception
+            StopAllActivity("52", ex.ToString)
+            FileWrite(lERROR, ex.ToString)
+        End Try
     End Sub
 
     Private Sub btn_download_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_download.Click
@@ -1657,7 +1662,7 @@ EndFun:
                 UpdateStatusMess("Unable to Connect Remote Machine", "2")
                 FileWrite(lERROR, "Unable to Connect Remote Machine")
             End If
-        Catch ex As SocketException
+        Catch ex As Exception
             StopAllActivity("52", ex.ToString)
             FileWrite(lERROR, ex.ToString)
         End Try

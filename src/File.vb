@@ -93,7 +93,7 @@ Public Class File
     End Sub
     Public Sub ReadFile(ByVal pFName As String)
         Try
-            Dim fs As System.IO.FileStream = System.IO.File.Open(pFName, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
+            Dim fs As System.IO.FileStream = System.IO.File.Open(pFName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs)
             sr.Close()
             fs.Close()
@@ -163,7 +163,7 @@ Public Class File
         Do While fStream.Peek() > -1
             lineOfText = fStream.ReadLine
             words = lineOfText.Split(New Char() {"="c}, 2)
-            dataTableInstance.Rows.Add(words(0), words(1))
+            dataTableInstance.Rows.Add(words)
 
         Loop
         ' The reader must be closed before the StreamWriter below opens the same file, which
@@ -177,9 +177,9 @@ Public Class File
             If dataTableInstance.Rows(i).Item(1).ToString().Trim().ToUpper() = "Y" And dataTableInstance.Rows(i).Item(0).ToString() = "ALLOWDOWNLOAD" Then
                 writer.WriteLine(dataTableInstance.Rows(i).Item(0).ToString() + "=" + "N")
             Else
-                ' Every other line is written back byte for byte after the first "=", keeping its
-                ' original spacing and order.
-                writer.WriteLine(dataTableInstance.Rows(i).Item(0).ToString() + "=" + dataTableInstance.Rows(i).Item(1).ToString())
+                ' Every other line, a line without "=" too, is written back as it was read, keeping
+                ' its original spacing and order.
+                writer.WriteLine(dataTableInstance.Rows(i).Item(0).ToString() + If(IsDBNull(dataTableInstance.Rows(i).Item(1)), "", "=" + dataTableInstance.Rows(i).Item(1).ToString()))
             End If
         Next
         writer.Close()
@@ -201,7 +201,7 @@ Public Class File
         Do While fStream.Peek() > -1
             lineOfText = fStream.ReadLine
             words = lineOfText.Split(New Char() {"="c}, 2)
-            dataTableInstance.Rows.Add(words(0), words(1))
+            dataTableInstance.Rows.Add(words)
 
         Loop
         fStream.Dispose()
@@ -213,7 +213,7 @@ Public Class File
             If dataTableInstance.Rows(i).Item(1).ToString().Trim().ToUpper() = "N" And dataTableInstance.Rows(i).Item(0).ToString() = "ALLOWDOWNLOAD" Then
                 writer.WriteLine(dataTableInstance.Rows(i).Item(0).ToString() + "=" + "Y")
             Else
-                writer.WriteLine(dataTableInstance.Rows(i).Item(0).ToString() + "=" + dataTableInstance.Rows(i).Item(1).ToString())
+                writer.WriteLine(dataTableInstance.Rows(i).Item(0).ToString() + If(IsDBNull(dataTableInstance.Rows(i).Item(1)), "", "=" + dataTableInstance.Rows(i).Item(1).ToString()))
             End If
         Next
 
@@ -234,6 +234,8 @@ Public Class File
             lLine = sr.ReadLine()
             Do Until lLine Is Nothing
                 lArr = Split(lLine, "=", 2)
+                ' A key without "=" reads as an empty value.
+                ReDim Preserve lArr(1)
                 Select Case UCase(Trim(lArr(0)))
                     Case UCase(Trim("REMOTESERVERIP"))
                         lRemoteserverip = Trim(lArr(1))

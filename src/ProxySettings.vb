@@ -43,8 +43,8 @@ Public Class ProxySettings
 
             Do While objreader.Peek() > -1
                 filename = objreader.ReadLine()
-                words = filename.Split("=")
-                dt.Rows.Add(words(0), words(1))
+                words = filename.Split(New Char() {"="c}, 2)
+                dt.Rows.Add(words)
             Loop
             objreader.Dispose()
             objreader.Close()
@@ -94,11 +94,12 @@ Public Class ProxySettings
 
         Do While objreader.Peek() > -1
             filename = objreader.ReadLine()
-            words = filename.Split("=")
-            dt.Rows.Add(words(0), words(1))
+            words = filename.Split(New Char() {"="c}, 2)
+            dt.Rows.Add(words)
         Loop
         objreader.Dispose()
         objreader.Close()
+        If dt.Select("TRIM([first]) = 'Proxy'").Length = 0 Then dt.Rows.Add("Proxy")
 
         Dim objStreamWriter As TextWriter
         objStreamWriter = New StreamWriter(FILE_PARAMETERS)
@@ -110,16 +111,14 @@ Public Class ProxySettings
                 objStreamWriter.WriteLine("proxyPassword" & "=" & var_PPassword)
                 objStreamWriter.WriteLine("RemoteWEBAddress" & "=" & var_RemorteURL)
                 objStreamWriter.WriteLine("proxyserverAndPort" & "=" & var_PServerIP & ":" & var_PPORT)
-                objStreamWriter.Close()
-                MessageBox.Show("Proxy has been created successfully. Please restart the BRITERIA Exe.", "Information")
-                System.Diagnostics.Process.Start(Application.ExecutablePath)
-                Application.Exit()
-                Exit Sub
-            Else
-                objStreamWriter.WriteLine(dt.Rows(i).Item(0).ToString & "=" & dt.Rows(i).Item(1).ToString)
+            ElseIf Array.IndexOf({"DOMAIN", "PROXYUSERNAME", "PROXYPASSWORD", "REMOTEWEBADDRESS", "PROXYSERVERANDPORT"}, dt.Rows(i).Item(0).ToString.Trim.ToUpper) < 0 Then
+                objStreamWriter.WriteLine(dt.Rows(i).Item(0).ToString & If(IsDBNull(dt.Rows(i).Item(1)), "", "=" & dt.Rows(i).Item(1).ToString))
             End If
         Next
         objStreamWriter.Close()
+        MessageBox.Show("Proxy has been created successfully. Please restart the BRITERIA Exe.", "Information")
+        System.Diagnostics.Process.Start(Application.ExecutablePath)
+        Application.Exit()
 
 
     End Sub
@@ -146,7 +145,7 @@ Err_Conv:
     Public Function decrypts(ByVal mystring, ByVal MyMax) As String
         On Error GoTo Err_Conv
         Dim myasc, mychr
-        For x = 1 To 30
+        For x = 1 To Len(mystring)
             mychr = Mid(mystring, x, 1)
             myasc = Asc(mychr)
             myasc -= 10
@@ -324,7 +323,7 @@ Err_Conv:
     End Function
 
     Function rev(ByVal mybinary)
-
+        Dim temp As String = ""
         For x = 1 To 8
             a = Mid(mybinary, x, 1)
             If a = 1 Then

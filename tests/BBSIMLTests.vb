@@ -67,17 +67,19 @@ Public Class BBSIMLTests
     End Sub
 
     <Fact>
-    Public Sub DeltaDownloadOfFileType1WritesEverySegment()
-        NewWorkFolder(Server.Port, "ALLOWDOWNLOAD=N")
-        System.IO.File.WriteAllText("S1", "OLD" & vbCrLf)
-        System.IO.File.WriteAllText("S2", "OLD" & vbCrLf)
-        System.IO.File.WriteAllText("S3", "X1" & vbCrLf)
+    Public Sub DeltaDownloadOfFileType1WritesEverySegmentIntoFilePath()
+        Dim lFolder As String = NewWorkFolder(Server.Port, "ALLOWDOWNLOAD=N")
+        System.IO.File.AppendAllLines("Settings.ini", {"FilePath=" & lFolder & "/trades/"})
+        System.IO.Directory.CreateDirectory("trades")
+        System.IO.File.WriteAllText("trades/S1", "OLD" & vbCrLf)
+        System.IO.File.WriteAllText("trades/S2", "OLD" & vbCrLf)
+        System.IO.File.WriteAllText("trades/S3", "X1" & vbCrLf)
         Dim lWindow As BBSIML = OpenMainWindow()
         Assert.EndsWith("00000000N TM3.1  ", Server.Accept())
         Server.Send(Ok)
         Server.Send("1{9{A?>S1^1}B?>S2^2}X1?>S3#@#X2?>S3^3}D?>S4^4}E?>S5^0")
         Assert.Equal("1111~Success~9~3.1  ", Server.ReadLine())
-        Assert.Equal({"A", "OLD" & vbCrLf & "B", "X1" & vbCrLf & "X2", "D", "E"}.Select(Function(l) l & vbCrLf), {"S1", "S2", "S3", "OTHERS", "S5"}.Select(AddressOf Contents))
+        Assert.Equal({"A", "OLD" & vbCrLf & "B", "X1" & vbCrLf & "X2", "D", "E"}.Select(Function(l) l & vbCrLf), {"S1", "S2", "S3", "OTHERS", "S5"}.Select(Function(f) Contents("trades/" & f)))
         Assert.Equal("N", Setting("ALLOWDOWNLOAD"))
         EndSession(lWindow, Server)
     End Sub
@@ -151,7 +153,7 @@ Public Class BBSIMLTests
         Server.Send(Ok)
         Dim lStatus As Control = Find(lWindow, "lbl_RemoteStatus")
         Dim lBroadcast As Control = Find(lWindow, "lbl_BroadCastMsg")
-        Server.Send("7001" & "MARKET OPEN".PadRight(250))
+        Server.Send("7001MARKET OPEN")
         Pump(Function() lStatus.Text = "REMOTE SERVER STATUS : MARKET OPEN")
         Server.Send("9999Holiday tomorrow3.1  ")
         Pump(Function() lBroadcast.Text = "BROADCAST STATUS : Holiday tomorrow")
@@ -161,6 +163,20 @@ Public Class BBSIMLTests
         Pump(Function() lStatus.ForeColor = Color.Red)
         lWindow.sendData30Sec()
         Pump(Function() lStatus.Text = "REMOTE SERVER STATUS : Unable to Connect Remote Machine")
+        lWindow.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ProxyConnectionThatFailsShowsUnableToConnect()
+        Dim lClosed As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        lClosed.Start()
+        lClosed.Stop()
+        Dim lShift As New ProxySettings
+        Dim lAddress As String = "http://127.0.0.1:" & CType(lClosed.LocalEndpoint, Net.IPEndPoint).Port & "/"
+        NewWorkFolder(0, "Proxy=Y")
+        System.IO.File.AppendAllLines("Settings.ini", {"RemoteWEBAddress=" & lShift.encrypts(lAddress, lAddress.Length), "proxyserverAndPort=" & lShift.encrypts("127.0.0.1:3128", 14) & ":"})
+        Dim lWindow As BBSIML = OpenMainWindow()
+        Pump(Function() Find(lWindow, "lbl_RemoteStatus").Text = "REMOTE SERVER STATUS : Unable to Connect Remote Machine")
         lWindow.Dispose()
     End Sub
 

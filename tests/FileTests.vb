@@ -17,21 +17,22 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub ReadSettingsParametersTakesTheLastOfARepeatedKeyAndStopsAtALineWithoutValue()
-        WriteSettings(" memberid = M1", "MEMBERID=M2 ", "filepath=/trades/", "PASSWORD", "LOGINID=never")
-        Settings.lLoginid = "kept"
+    Public Sub ReadSettingsParametersTakesTheLastOfARepeatedKeyAndReadsAKeyWithoutValueAsEmpty()
+        WriteSettings(" memberid = M1", "MEMBERID=M2 ", "filepath=/trades/", "PASSWORD", "LOGINID=read")
+        Settings.lPassword = "before"
         Settings.ReadSettingsParameters()
         Assert.Equal("M2", Settings.lMemberid)
         Assert.Equal("/trades/", Settings.lFilepath)
-        Assert.Equal("kept", Settings.lLoginid)
+        Assert.Equal("", Settings.lPassword)
+        Assert.Equal("read", Settings.lLoginid)
     End Sub
 
     <Fact>
     Public Sub FileUpdateTurnsAllowDownloadYIntoNAndDeltaFileUpdateTurnsItBack()
-        WriteSettings("ALLOWDOWNLOAD= y", "PASSWORD= a=b ", "allowdownload=Y")
+        WriteSettings("ALLOWDOWNLOAD= y", "", "; note", "PASSWORD= a=b ", "allowdownload=Y")
         Settings.fileupdate()
-        Assert.Equal({"ALLOWDOWNLOAD=N", "PASSWORD= a=b ", "allowdownload=Y"}, System.IO.File.ReadAllLines("Settings.ini"))
+        Assert.Equal({"ALLOWDOWNLOAD=N", "", "; note", "PASSWORD= a=b ", "allowdownload=Y"}, System.IO.File.ReadAllLines("Settings.ini"))
         Settings.deltafileupdate()
-        Assert.Equal({"ALLOWDOWNLOAD=Y", "PASSWORD= a=b ", "allowdownload=Y"}, System.IO.File.ReadAllLines("Settings.ini"))
+        Assert.Equal({"ALLOWDOWNLOAD=Y", "", "; note", "PASSWORD= a=b ", "allowdownload=Y"}, System.IO.File.ReadAllLines("Settings.ini"))
     End Sub
 End Class
