@@ -1626,7 +1626,6 @@ EndFun:
             End If
         Catch ex As Exception
             StopAllActivity("52", ex.ToString)
-            FileWrite(lERROR, ex.ToString)
         End Try
     End Sub
 
