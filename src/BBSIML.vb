@@ -192,8 +192,8 @@ Public Class BBSIML
             Dim lwebResponse As Object = lWebRequest.GetResponse
             Dim lWebStream As Object = lwebResponse.GetResponseStream
             Dim lWebStreamType As Object = lWebStream.GetType
-            Dim lBindingFlag As Object = lWebStreamType.GetProperty("Connection", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
-            Dim lConnection As Object = lBindingFlag.GetValue(lWebStream, Nothing)
+            Dim lConnectionProperty As Object = lWebStreamType.GetProperty("Connection", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
+            Dim lConnection As Object = lConnectionProperty.GetValue(lWebStream, Nothing)
 
             Dim lType As Object = lConnection.GetType
 
@@ -270,7 +270,7 @@ Public Class BBSIML
                 Dim lRemotegetData As New Thread(AddressOf getData)
                 lRemotegetData.Start()
 
-                ProcessReceiveMessageFormRemote()
+                ProcessReceiveMessageFromRemote()
             Else
                 UpdateStatusMess("Unable to Connect Remote Machine", "2")
                 FileWrite(lERROR, "Unable to Connect Remote Machine")
@@ -290,7 +290,7 @@ Public Class BBSIML
         End Try
 
     End Sub
-    Private Sub ProcessReceiveMessageFormRemote()
+    Private Sub ProcessReceiveMessageFromRemote()
         Dim ClientMessage As String = ""
         While lStopRemote
             Try
@@ -458,17 +458,17 @@ Public Class BBSIML
 
                     If lRemoteData.StartsWith("9999") Then
 
-                        Dim lEndindex As String
+                        Dim lBroadcastMess As String
 
                         If lRemoteData.Substring(lRemoteData.Length - 3, 3) = "CLS" Then
-                            lEndindex = lRemoteData.Substring(0, lRemoteData.Length - 8)
+                            lBroadcastMess = lRemoteData.Substring(0, lRemoteData.Length - 8)
                         Else
-                            lEndindex = lRemoteData.Substring(0, lRemoteData.Length - 5)
+                            lBroadcastMess = lRemoteData.Substring(0, lRemoteData.Length - 5)
                         End If
 
-                        Invoke(New BROADCASTMESSUPDATE(AddressOf lblBroadCastMessUpdate), New String() {lEndindex.Substring(4)})
+                        Invoke(New BROADCASTMESSUPDATE(AddressOf lblBroadCastMessUpdate), New String() {lBroadcastMess.Substring(4)})
                         If lRemoteData.Substring(lRemoteData.Length - 3, 3) = "CLS" Then
-                            StopAllActivity("999", lEndindex, 2)
+                            StopAllActivity("999", lBroadcastMess, 2)
                         End If
 
 
@@ -655,16 +655,16 @@ EndFun:
         ElseIf lFileType = 5 Then
             Dim ltradeFile As String = ""
             Dim lreplacementString() As String = lMess.Split(vbCrLf)
-            Dim ltradeOrderNo() As String = Nothing
+            Dim lRowParts() As String = Nothing
             Dim lstprowstring() As String = Nothing
             Dim lstpWithoutRowesepString() As String = Nothing
             lstprowstring = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
 
             For i As Integer = 0 To lstprowstring.Length - 1
-                ltradeOrderNo = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
+                lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
                 If lFileKind = "1" Then
-                    If ltradeOrderNo(1) = "3" Then
-                        Dim lwithrowreplaceString As String = ltradeOrderNo(0)
+                    If lRowParts(1) = "3" Then
+                        Dim lwithrowreplaceString As String = lRowParts(0)
                         lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                         lstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
                         ltradeFile = TradeFileName(lstpWithoutRowesepString(0).Substring(lstpWithoutRowesepString(0).IndexOf("?>") + 2))
@@ -712,8 +712,8 @@ EndFun:
                         lwithrowreplaceString = ""
                     End If
                 ElseIf lFileKind = "2" Then
-                    If ltradeOrderNo(1) = "3" Then
-                        Dim lwithrowreplaceString As String = ltradeOrderNo(0)
+                    If lRowParts(1) = "3" Then
+                        Dim lwithrowreplaceString As String = lRowParts(0)
                         lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                         lstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
 
@@ -774,13 +774,13 @@ EndFun:
                 If lFileKind = "1" Then
 
                     Dim lreplacementString() As String = lMess.Split(vbCrLf)
-                    Dim ltradeOrderNo() As String = Nothing
+                    Dim lRowParts() As String = Nothing
                     Dim lstprowstring() As String = Nothing
                     lstprowstring = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
                     For i As Integer = 0 To lstprowstring.Length - 1
-                        ltradeOrderNo = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
-                        If ltradeOrderNo(1) = "3" Then
-                            Dim lwithrowreplaceString As String = ltradeOrderNo(0)
+                        lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
+                        If lRowParts(1) = "3" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                             lsubString = lwithrowreplaceString.Split(vbCrLf)
                             ltradeFile = TradeFileName(lsubString(0).Substring(lsubString(0).IndexOf("?>") + 2))
@@ -830,14 +830,14 @@ EndFun:
                     Next
                 ElseIf lFileKind = "2" Then
                     Dim lreplacementString() As String = lMess.Split(vbCrLf)
-                    Dim ltradeOrderNo() As String = Nothing
+                    Dim lRowParts() As String = Nothing
                     Dim lWithOutRawSepdata() As String = Nothing
                     Dim lrowString() As String = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
 
                     For j As Integer = 0 To lrowString.Length - 1
-                        ltradeOrderNo = lrowString(j).Split(TradeSegIndSeparator.ToString.Trim)
-                        If ltradeOrderNo(1) = "1" Then
-                            Dim lwithrowreplaceString As String = ltradeOrderNo(0)
+                        lRowParts = lrowString(j).Split(TradeSegIndSeparator.ToString.Trim)
+                        If lRowParts(1) = "1" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                             lWithOutRawSepdata = lwithrowreplaceString.Split(vbCrLf)
                             For k As Integer = 0 To lWithOutRawSepdata.Length - 1
@@ -873,8 +873,8 @@ EndFun:
 
 
                             lwithrowreplaceString = ""
-                        ElseIf ltradeOrderNo(1) = "2" Then
-                            Dim lwithrowreplaceString As String = ltradeOrderNo(0)
+                        ElseIf lRowParts(1) = "2" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                             lWithOutRawSepdata = lwithrowreplaceString.Split(vbCrLf)
                             For k As Integer = 0 To lWithOutRawSepdata.Length - 1
@@ -911,8 +911,8 @@ EndFun:
 
 
                             lwithrowreplaceString = ""
-                        ElseIf ltradeOrderNo(1) = "3" Then
-                            Dim lwithrowreplaceString As String = ltradeOrderNo(0)
+                        ElseIf lRowParts(1) = "3" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                             lWithOutRawSepdata = lwithrowreplaceString.Split(vbCrLf)
                             For k As Integer = 0 To lWithOutRawSepdata.Length - 1
@@ -948,8 +948,8 @@ EndFun:
                             Next
 
                             lwithrowreplaceString = ""
-                        ElseIf ltradeOrderNo(1) = "4" Then
-                            Dim lwithrowreplaceString As String = ltradeOrderNo(0)
+                        ElseIf lRowParts(1) = "4" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                             lWithOutRawSepdata = lwithrowreplaceString.Split(vbCrLf)
                             For k As Integer = 0 To lWithOutRawSepdata.Length - 1
@@ -986,7 +986,7 @@ EndFun:
 
                             lwithrowreplaceString = ""
                         Else
-                            Dim lwithrowreplaceString As String = ltradeOrderNo(0)
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                             lWithOutRawSepdata = lwithrowreplaceString.Split(vbCrLf)
                             For k As Integer = 0 To lWithOutRawSepdata.Length - 1
@@ -1015,7 +1015,7 @@ EndFun:
                 End If
             ElseIf lFileKind = "1" Then
                 Dim lreplacementString() As String = lMess.Split(vbCrLf)
-                Dim lTradeOrderNo() As String = Nothing
+                Dim lRowParts() As String = Nothing
                 Dim lstprowstring() As String = Nothing
                 Dim llstpWithoutRowesepString() As String = Nothing
 
@@ -1024,9 +1024,9 @@ EndFun:
                     Try
 
 
-                        lTradeOrderNo = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
-                        If lTradeOrderNo(1) = "1" Then
-                            Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                        lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
+                        If lRowParts(1) = "1" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                             llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
                             For j As Integer = 0 To llstpWithoutRowesepString.Length - 1
@@ -1067,8 +1067,8 @@ EndFun:
 
                             Next
                             lwithrowreplaceString = ""
-                        ElseIf lTradeOrderNo(1) = "2" Then
-                            Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                        ElseIf lRowParts(1) = "2" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                             llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
                             For j As Integer = 0 To llstpWithoutRowesepString.Length - 1
@@ -1104,8 +1104,8 @@ EndFun:
 
                             Next
                             lwithrowreplaceString = ""
-                        ElseIf lTradeOrderNo(1) = "3" Then
-                            Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                        ElseIf lRowParts(1) = "3" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
 
                             llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
@@ -1156,8 +1156,8 @@ EndFun:
 
                             Next
                             lwithrowreplaceString = ""
-                        ElseIf lTradeOrderNo(1) = "4" Then
-                            Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                        ElseIf lRowParts(1) = "4" Then
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
 
                             llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
@@ -1197,7 +1197,7 @@ EndFun:
                             Next
                             lwithrowreplaceString = ""
                         Else
-                            Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                            Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
 
                             llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
@@ -1227,7 +1227,7 @@ EndFun:
                             lwithrowreplaceString = ""
                         End If
                     Catch ex As Exception
-                        lFile.WriteFile(ltradeFile, lTradeOrderNo(0).Replace(TradeDataSeparator.ToString.Trim, vbCrLf))
+                        lFile.WriteFile(ltradeFile, lRowParts(0).Replace(TradeDataSeparator.ToString.Trim, vbCrLf))
 
                     End Try
 
@@ -1235,14 +1235,14 @@ EndFun:
                 Next
             ElseIf lFileKind = "2" Then
                 Dim lreplacementString() As String = lMess.Split(vbCrLf)
-                Dim lTradeOrderNo() As String = Nothing
+                Dim lRowParts() As String = Nothing
                 Dim llstpWithoutRowesepString() As String = Nothing
                 Dim lrowString() As String = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
 
                 For j As Integer = 0 To lrowString.Length - 1
-                    lTradeOrderNo = lrowString(j).Split(TradeSegIndSeparator.ToString.Trim)
-                    If lTradeOrderNo(1) = "1" Then
-                        Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                    lRowParts = lrowString(j).Split(TradeSegIndSeparator.ToString.Trim)
+                    If lRowParts(1) = "1" Then
+                        Dim lwithrowreplaceString As String = lRowParts(0)
                         lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                         llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
                         For k As Integer = 0 To llstpWithoutRowesepString.Length - 1
@@ -1277,8 +1277,8 @@ EndFun:
                         Next
 
                         lwithrowreplaceString = ""
-                    ElseIf lTradeOrderNo(1) = "2" Then
-                        Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                    ElseIf lRowParts(1) = "2" Then
+                        Dim lwithrowreplaceString As String = lRowParts(0)
                         lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                         llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
                         For k As Integer = 0 To llstpWithoutRowesepString.Length - 1
@@ -1314,8 +1314,8 @@ EndFun:
                         Next
 
                         lwithrowreplaceString = ""
-                    ElseIf lTradeOrderNo(1) = "3" Then
-                        Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                    ElseIf lRowParts(1) = "3" Then
+                        Dim lwithrowreplaceString As String = lRowParts(0)
                         lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                         llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
                         For k As Integer = 0 To llstpWithoutRowesepString.Length - 1
@@ -1366,8 +1366,8 @@ EndFun:
                         Next
 
                         lwithrowreplaceString = ""
-                    ElseIf lTradeOrderNo(1) = "4" Then
-                        Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                    ElseIf lRowParts(1) = "4" Then
+                        Dim lwithrowreplaceString As String = lRowParts(0)
                         lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                         llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
                         For k As Integer = 0 To llstpWithoutRowesepString.Length - 1
@@ -1401,7 +1401,7 @@ EndFun:
 
                         lwithrowreplaceString = ""
                     Else
-                        Dim lwithrowreplaceString As String = lTradeOrderNo(0)
+                        Dim lwithrowreplaceString As String = lRowParts(0)
                         lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
                         llstpWithoutRowesepString = lwithrowreplaceString.Split(vbCrLf)
                         For k As Integer = 0 To llstpWithoutRowesepString.Length - 1
@@ -1579,7 +1579,7 @@ EndFun:
         End Try
     End Sub
 
-    Public Sub sendData30Sec()
+    Public Sub sendHealthCheck()
         Try
             If lTCPClientRemote.Connected Then
                 lRemoteWriteStream.WriteLine("Healthcheckup")
@@ -1596,7 +1596,7 @@ EndFun:
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TMR_SENDMSGTOSERVER.Tick
-        sendData30Sec()
+        sendHealthCheck()
 
     End Sub
 

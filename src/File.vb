@@ -156,10 +156,10 @@ Public Class File
         Dim words() As String
 
         Dim dataTableInstance As New System.Data.DataTable()
-        Dim donnee As System.Data.DataColumn = New System.Data.DataColumn("first")
-        dataTableInstance.Columns.Add(donnee)
-        donnee = New System.Data.DataColumn("secod")
-        dataTableInstance.Columns.Add(donnee)
+        Dim column As System.Data.DataColumn = New System.Data.DataColumn("first")
+        dataTableInstance.Columns.Add(column)
+        column = New System.Data.DataColumn("second")
+        dataTableInstance.Columns.Add(column)
         Do While fStream.Peek() > -1
             lineOfText = fStream.ReadLine
             words = lineOfText.Split(New Char() {"="c}, 2)
@@ -194,10 +194,10 @@ Public Class File
         Dim lineOfText As String
         Dim words() As String
         Dim dataTableInstance As New System.Data.DataTable()
-        Dim donnee As System.Data.DataColumn = New System.Data.DataColumn("first")
-        dataTableInstance.Columns.Add(donnee)
-        donnee = New System.Data.DataColumn("secod")
-        dataTableInstance.Columns.Add(donnee)
+        Dim column As System.Data.DataColumn = New System.Data.DataColumn("first")
+        dataTableInstance.Columns.Add(column)
+        column = New System.Data.DataColumn("second")
+        dataTableInstance.Columns.Add(column)
         Do While fStream.Peek() > -1
             lineOfText = fStream.ReadLine
             words = lineOfText.Split(New Char() {"="c}, 2)

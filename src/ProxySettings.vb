@@ -3,7 +3,7 @@ Imports System.Security.Cryptography
 Public Class ProxySettings
     Private var_PUserName As String
     Private var_PPassword As String
-    Private var_RemorteURL As String
+    Private var_RemoteURL As String
     Private var_PServerIP As String
     Private var_PPORT As String
     Private var_Domain As String
@@ -23,14 +23,14 @@ Public Class ProxySettings
         var_Domain = encrypts(txtdomainname.Text, txtdomainname.Text.Length)
         var_PUserName = encrypts(txt_PUserName.Text, txt_PUserName.Text.Length)
         var_PPassword = encrypts(txt_PPassword.Text, txt_PPassword.Text.Length)
-        var_RemorteURL = encrypts(txt_RemoteURL.Text, txt_RemoteURL.Text.Length)
+        var_RemoteURL = encrypts(txt_RemoteURL.Text, txt_RemoteURL.Text.Length)
         var_PServerIP = encrypts(txt_PServerIP.Text & ":" & txt_PPort.Text, txt_PServerIP.Text.Length + txt_PPort.Text.Length + 1)
 
         fileupdate()
     End Sub
     Public Sub fileupdate1()
         Try
-            Dim filename As String
+            Dim lineOfText As String
             Dim words As String()
             Dim objreader As New System.IO.StreamReader(FILE_PARAMETERS)
             Dim dt As New DataTable
@@ -38,12 +38,12 @@ Public Class ProxySettings
 
             dc = New DataColumn("first")
             dt.Columns.Add(dc)
-            dc = New DataColumn("secod")
+            dc = New DataColumn("second")
             dt.Columns.Add(dc)
 
             Do While objreader.Peek() > -1
-                filename = objreader.ReadLine()
-                words = filename.Split(New Char() {"="c}, 2)
+                lineOfText = objreader.ReadLine()
+                words = lineOfText.Split(New Char() {"="c}, 2)
                 dt.Rows.Add(words)
             Loop
             objreader.Dispose()
@@ -60,7 +60,7 @@ Public Class ProxySettings
                     sWrite.WriteLine("Domain=" & var_Domain)
                     sWrite.WriteLine("ProxyUserName=" & var_PUserName)
                     sWrite.WriteLine("proxyPassword=" & var_PPassword)
-                    sWrite.WriteLine("RemoteWEBAddress=" & var_RemorteURL)
+                    sWrite.WriteLine("RemoteWEBAddress=" & var_RemoteURL)
                     sWrite.WriteLine("proxyserverAndPort=" & var_PServerIP & ":" & var_PPORT)
 
                 End If
@@ -81,7 +81,7 @@ Public Class ProxySettings
 
 
     Sub fileupdate()
-        Dim filename As String
+        Dim lineOfText As String
         Dim words As String()
         Dim objreader As New System.IO.StreamReader(FILE_PARAMETERS)
         Dim dt As New DataTable
@@ -89,12 +89,12 @@ Public Class ProxySettings
 
         dc = New DataColumn("first")
         dt.Columns.Add(dc)
-        dc = New DataColumn("secod")
+        dc = New DataColumn("second")
         dt.Columns.Add(dc)
 
         Do While objreader.Peek() > -1
-            filename = objreader.ReadLine()
-            words = filename.Split(New Char() {"="c}, 2)
+            lineOfText = objreader.ReadLine()
+            words = lineOfText.Split(New Char() {"="c}, 2)
             dt.Rows.Add(words)
         Loop
         objreader.Dispose()
@@ -109,7 +109,7 @@ Public Class ProxySettings
                 objStreamWriter.WriteLine("Domain" & "=" & var_Domain)
                 objStreamWriter.WriteLine("ProxyUserName" & "=" & var_PUserName)
                 objStreamWriter.WriteLine("proxyPassword" & "=" & var_PPassword)
-                objStreamWriter.WriteLine("RemoteWEBAddress" & "=" & var_RemorteURL)
+                objStreamWriter.WriteLine("RemoteWEBAddress" & "=" & var_RemoteURL)
                 objStreamWriter.WriteLine("proxyserverAndPort" & "=" & var_PServerIP & ":" & var_PPORT)
             ElseIf Array.IndexOf({"DOMAIN", "PROXYUSERNAME", "PROXYPASSWORD", "REMOTEWEBADDRESS", "PROXYSERVERANDPORT"}, dt.Rows(i).Item(0).ToString.Trim.ToUpper) < 0 Then
                 objStreamWriter.WriteLine(dt.Rows(i).Item(0).ToString & If(IsDBNull(dt.Rows(i).Item(1)), "", "=" & dt.Rows(i).Item(1).ToString))

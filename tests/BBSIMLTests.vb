@@ -161,7 +161,7 @@ Public Class BBSIMLTests
         Server.Send("9999Server going down3.1  CLS")
         Pump(Function() lBroadcast.Text = "BROADCAST STATUS : Server going down")
         Pump(Function() lStatus.ForeColor = Color.Red)
-        lWindow.sendData30Sec()
+        lWindow.sendHealthCheck()
         Pump(Function() lStatus.Text = "REMOTE SERVER STATUS : Unable to Connect Remote Machine")
         lWindow.Dispose()
     End Sub
@@ -187,7 +187,7 @@ Public Class BBSIMLTests
         Server.Accept()
         Server.Send(Ok)
         Pump(Function() Find(lWindow, "lbl_RemoteStatus").ForeColor = Color.Blue)
-        lWindow.sendData30Sec()
+        lWindow.sendHealthCheck()
         Assert.Equal("Healthcheckup", Server.ReadLine())
         EndSession(lWindow, Server)
     End Sub
