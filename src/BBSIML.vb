@@ -186,8 +186,7 @@ Public Class BBSIML
             lWebRequest.ReadWriteTimeout = 360000
             lWebRequest.Method = "CONNECT"
 
-            Dim lCredentials As Object = New NetworkCredential(ProxySettings.decrypts(lFile.lProxyuname, 28), ProxySettings.decrypts(lFile.lProxypass, 28), ProxySettings.decrypts(lFile.lDomain, 28))
-            lProxy.Credentials = lCredentials
+            lProxy.Credentials = New NetworkCredential(ProxySettings.decrypts(lFile.lProxyuname, 28), ProxySettings.decrypts(lFile.lProxypass, 28), ProxySettings.decrypts(lFile.lDomain, 28))
 
             Dim lwebResponse As Object = lWebRequest.GetResponse
             Dim lWebStream As Object = lwebResponse.GetResponseStream
@@ -201,9 +200,7 @@ Public Class BBSIML
             Dim lNetworkStream As Object = lNetworkStreamProperty.GetValue(lConnection, Nothing)
             Dim lNetworkStreamType As Object = lNetworkStream.GetType
             Dim lSocketProperty As Object = lNetworkStreamType.GetProperty("Socket", Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
-            Dim lConn As Object = CType(lSocketProperty.GetValue(lNetworkStream, Nothing), Socket)
-
-            Dim lSocket As Socket = CType(lConn, Socket)
+            Dim lSocket As Socket = CType(lSocketProperty.GetValue(lNetworkStream, Nothing), Socket)
             lSocket.ReceiveTimeout = 0
             lSocket.SendTimeout = 0
 
@@ -352,7 +349,7 @@ Public Class BBSIML
                 gMessageList.Clear()
             End SyncLock
 
-            FileWrite(lERROR, pErrorStage + pExMessage.ToString)
+            FileWrite(lERROR, pErrorStage + pExMessage)
             lTCPClientRemote = New TcpClient
             If lTCPClientRemote.Connected Then
                 lTCPClientRemote.Close()
@@ -391,9 +388,7 @@ Public Class BBSIML
                 Dim rowCount As Integer = 0
                 Dim lTradeData() As String
                 Dim lStatusString() As String
-                Dim lBCNumber As Short
                 Dim lStatusMess As String
-                Dim errmsg As DialogResult
                 While rowCount < lNoOfRows
 
                     SyncLock (gMessageList)
@@ -402,14 +397,9 @@ Public Class BBSIML
                     If lRemoteData.StartsWith("1") Then
                         lLastSrno = ""
                         lTradeData = lRemoteData.Split(TradeSeparator)
+                        lLastSrno = lTradeData(1)
 
-                        If InStr(lTradeData(1).ToString, Chr(13)) <> 0 Then
-                            lBCNumber = 0
-                        End If
-                        lLastSrno = lTradeData(1).ToString
-
-                        Dim str As String = lTradeData(2).ToString
-                        FileWrite(lLOG, str, 4)
+                        FileWrite(lLOG, lTradeData(2), 4)
 
                         lRemoteWriteStream.WriteLine("1111" + "~" + "Success" + "~" + lLastSrno + "~" + "3.1" + "  ")
                         lRemoteWriteStream.Flush()
@@ -418,9 +408,8 @@ Public Class BBSIML
                         lLastSrno = ""
                         lTradeData = lRemoteData.Split(TradeSeparator)
 
-                        lLastSrno = lTradeData(1).ToString
-                        Dim str As String = lTradeData(2).ToString
-                        FileWrite(lLOG, str, 4)
+                        lLastSrno = lTradeData(1)
+                        FileWrite(lLOG, lTradeData(2), 4)
 
                         lRemoteWriteStream.WriteLine("1111" + "~" + "Success" + "~" + lLastSrno + "~" + "3.1" + "  ")
                         lRemoteWriteStream.Flush()
@@ -433,24 +422,23 @@ Public Class BBSIML
                         lStatusString = lRemoteData.Split(TradeSeparator)
 
 
-                        lLastSrno = lStatusString(1).ToString
-                        Dim ld As String = lStatusString(2).ToString
-                        If (lStatusString(1).ToString) > 0 Then
-                            FileWrite(lLOG, ld, 5)
+                        lLastSrno = lStatusString(1)
+                        If lStatusString(1) > 0 Then
+                            FileWrite(lLOG, lStatusString(2), 5)
                             lRemoteWriteStream.WriteLine("9001" + "~" + "Success" + "~" + lLastSrno + "~" + "3.1" + "  ")
                             lRemoteWriteStream.Flush()
 
-                            errmsg = MsgBox("Trade Downloaded SuccessFully")
+                            MsgBox("Trade Downloaded SuccessFully")
 
                         Else
-                            FileWrite(lERROR, lStatusString(2).ToString)
-                            MsgBox(lStatusString(2).ToString + txt_orderno.Text.ToString)
+                            FileWrite(lERROR, lStatusString(2))
+                            MsgBox(lStatusString(2) + txt_orderno.Text)
                         End If
 
                     End If
 
                     If lRemoteData.StartsWith("700") Then
-                        lStatusMess = Trim(Mid(lRemoteData, 5, 250)).ToString
+                        lStatusMess = Trim(Mid(lRemoteData, 5, 250))
                         UpdateStatusMess(lStatusMess, "1")
 
                         FileWrite(lLOG, lRemoteData, 3)
@@ -501,14 +489,10 @@ Public Class BBSIML
         Select Case pFileType
             Case lERROR
                 If MesaageLogToolStripMenuItem.Checked Then
-                    Dim K As ERRORLOG
-                    K = AddressOf UPDATE_ERRORLOG
-                    K.Invoke(pMessage)
+                    UPDATE_ERRORLOG(pMessage)
                 End If
             Case lLOG
-                Dim K As MESSLOG
-                K = AddressOf UPDATE_MESSLOG
-                K.Invoke(pMessage, pFileKind)
+                UPDATE_MESSLOG(pMessage, pFileKind)
         End Select
     End Sub
 
@@ -584,7 +568,7 @@ Public Class BBSIML
             End If
 
             FileWrite(lLOG, lClientMessage.ToString, 2)
-            Dim lReturnmessage As String = lRemoteReadStream.ReadLine.ToString
+            Dim lReturnmessage As String = lRemoteReadStream.ReadLine
             FileWrite(lLOG, lClientMessage.ToString, 3)
             If Not lReturnmessage.Contains("HealthCheckup") Then
                 If lReturnmessage.Substring(0, 4) = "7000" Then
@@ -595,7 +579,7 @@ Public Class BBSIML
                 End If
             End If
         Catch ex As Exception
-            FileWrite(lERROR, ex.Message.ToString)
+            FileWrite(lERROR, ex.Message)
         End Try
 
         Return True
@@ -625,7 +609,6 @@ EndFun:
 
 
     Private Sub PushData(ByVal pClientData As String)
-        Dim lTemp As String = ""
         Dim lData As String = ""
         If InStr(pClientData, vbCrLf) > 0 Then
             lData = pClientData.Substring(0, InStr(pClientData, vbCrLf) - 1)
@@ -637,31 +620,30 @@ EndFun:
         lRemoteWriteStream.Flush()
         lRemoteWriteStream.Close()
         FileWrite(lLOG, lData, 2)
-        lData = ""
     End Sub
     Delegate Sub BROADCASTMESSUPDATE(ByVal lstatusMessage As String)
     Delegate Sub ERRORLOG(ByVal lErrorMess As String)
     Delegate Sub FORMSIZE(ByVal lwidth As Integer, ByVal lheight As Integer)
     Delegate Sub MESSLOG(ByVal lMess As String, ByVal lFileType As Integer)
     Public Sub UPDATE_ERRORLOG(ByVal lErrorMessage As String)
-        lFile.WriteInFile(lErrorFile, lErrorMessage.ToString)
+        lFile.WriteInFile(lErrorFile, lErrorMessage)
     End Sub
     Public Sub UPDATE_MESSLOG(ByVal lMess As String, ByVal lFileType As Integer)
         CurrentDirPath = Directory.GetCurrentDirectory()
         Dim lsubString() As String = Nothing
         Dim lFileKind As String = lFile.lFileType
         If lFileType = 1 Then
-            lFile.WriteInFile(lCTCLReceiveFile, lMess.ToString)
+            lFile.WriteInFile(lCTCLReceiveFile, lMess)
         ElseIf lFileType = 5 Then
             Dim ltradeFile As String = ""
             Dim lreplacementString() As String = lMess.Split(vbCrLf)
             Dim lRowParts() As String = Nothing
             Dim lstprowstring() As String = Nothing
             Dim lstpWithoutRowesepString() As String = Nothing
-            lstprowstring = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
+            lstprowstring = lreplacementString(0).Split(TradeRowSeparator.Trim)
 
             For i As Integer = 0 To lstprowstring.Length - 1
-                lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
+                lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.Trim)
                 If lFileKind = "1" Then
                     If lRowParts(1) = "3" Then
                         Dim lwithrowreplaceString As String = lRowParts(0)
@@ -776,9 +758,9 @@ EndFun:
                     Dim lreplacementString() As String = lMess.Split(vbCrLf)
                     Dim lRowParts() As String = Nothing
                     Dim lstprowstring() As String = Nothing
-                    lstprowstring = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
+                    lstprowstring = lreplacementString(0).Split(TradeRowSeparator.Trim)
                     For i As Integer = 0 To lstprowstring.Length - 1
-                        lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
+                        lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.Trim)
                         If lRowParts(1) = "3" Then
                             Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
@@ -832,10 +814,10 @@ EndFun:
                     Dim lreplacementString() As String = lMess.Split(vbCrLf)
                     Dim lRowParts() As String = Nothing
                     Dim lWithOutRawSepdata() As String = Nothing
-                    Dim lrowString() As String = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
+                    Dim lrowString() As String = lreplacementString(0).Split(TradeRowSeparator.Trim)
 
                     For j As Integer = 0 To lrowString.Length - 1
-                        lRowParts = lrowString(j).Split(TradeSegIndSeparator.ToString.Trim)
+                        lRowParts = lrowString(j).Split(TradeSegIndSeparator.Trim)
                         If lRowParts(1) = "1" Then
                             Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
@@ -1019,12 +1001,12 @@ EndFun:
                 Dim lstprowstring() As String = Nothing
                 Dim llstpWithoutRowesepString() As String = Nothing
 
-                lstprowstring = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
+                lstprowstring = lreplacementString(0).Split(TradeRowSeparator.Trim)
                 For i As Integer = 0 To lstprowstring.Length - 1
                     Try
 
 
-                        lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.ToString.Trim)
+                        lRowParts = lstprowstring(i).Split(TradeSegIndSeparator.Trim)
                         If lRowParts(1) = "1" Then
                             Dim lwithrowreplaceString As String = lRowParts(0)
                             lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
@@ -1227,7 +1209,7 @@ EndFun:
                             lwithrowreplaceString = ""
                         End If
                     Catch ex As Exception
-                        lFile.WriteFile(ltradeFile, lRowParts(0).Replace(TradeDataSeparator.ToString.Trim, vbCrLf))
+                        lFile.WriteFile(ltradeFile, lRowParts(0).Replace(TradeDataSeparator.Trim, vbCrLf))
 
                     End Try
 
@@ -1237,10 +1219,10 @@ EndFun:
                 Dim lreplacementString() As String = lMess.Split(vbCrLf)
                 Dim lRowParts() As String = Nothing
                 Dim llstpWithoutRowesepString() As String = Nothing
-                Dim lrowString() As String = lreplacementString(0).Split(TradeRowSeparator.ToString.Trim)
+                Dim lrowString() As String = lreplacementString(0).Split(TradeRowSeparator.Trim)
 
                 For j As Integer = 0 To lrowString.Length - 1
-                    lRowParts = lrowString(j).Split(TradeSegIndSeparator.ToString.Trim)
+                    lRowParts = lrowString(j).Split(TradeSegIndSeparator.Trim)
                     If lRowParts(1) = "1" Then
                         Dim lwithrowreplaceString As String = lRowParts(0)
                         lwithrowreplaceString = lwithrowreplaceString.Replace(TradeDataSeparator, vbCrLf)
@@ -1439,7 +1421,7 @@ EndFun:
 
             stng = str.Split(vbCr)
             For i As Integer = 0 To stng.Length - 1
-                StrBuilderData.Append(stng(i).Substring(0, stng(i).ToString.IndexOf("?>")))
+                StrBuilderData.Append(stng(i).Substring(0, stng(i).IndexOf("?>")))
 
             Next
             lFile.WriteInFile(lTradeMessageFile_new, StrBuilderData.ToString)
@@ -1545,7 +1527,7 @@ EndFun:
 
     Private Sub ErrorLogToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim lLogoutMessage As String
-        lLogoutMessage = "6001" + getLoginID.ToString.PadRight(15, " ") + getMemberID.ToString.PadRight(10, " ") + getPASSWORD.ToString.PadRight(8, " ") + getBBSID.ToString.PadRight(10, " ")
+        lLogoutMessage = "6001" + getLoginID.PadRight(15, " ") + getMemberID.PadRight(10, " ") + getPASSWORD.PadRight(8, " ") + getBBSID.PadRight(10, " ")
         ProcessSendMessageForRemote(lLogoutMessage)
 
     End Sub
@@ -1553,14 +1535,12 @@ EndFun:
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         Try
             Dim lLogoutMessage As String
-            lLogoutMessage = "6001" + getLoginID.ToString.PadRight(15, " ") + getMemberID.ToString.PadRight(10, " ") + getPASSWORD.ToString.PadRight(8, " ") + getBBSID.ToString.PadRight(10, " ")
+            lLogoutMessage = "6001" + getLoginID.PadRight(15, " ") + getMemberID.PadRight(10, " ") + getPASSWORD.PadRight(8, " ") + getBBSID.PadRight(10, " ")
             ProcessSendMessageForRemote(lLogoutMessage)
 
-            Dim pro As Process = Process.GetCurrentProcess()
-            pro.Kill()
+            Process.GetCurrentProcess().Kill()
         Catch ex As Exception
-            Dim pro As Process = Process.GetCurrentProcess()
-            pro.Kill()
+            Process.GetCurrentProcess().Kill()
         End Try
 
     End Sub
@@ -1569,13 +1549,11 @@ EndFun:
         Try
             lFile.WriteInFile(lLogFile, "EXE CLOSED AT " + System.DateTime.Now.ToString + vbNewLine)
             Dim lLogoutMessage As String
-            lLogoutMessage = "6001" + getLoginID.ToString.PadRight(15, " ") + getMemberID.ToString.PadRight(10, " ") + getPASSWORD.ToString.PadRight(8, " ") + getBBSID.ToString.PadRight(10, " ")
+            lLogoutMessage = "6001" + getLoginID.PadRight(15, " ") + getMemberID.PadRight(10, " ") + getPASSWORD.PadRight(8, " ") + getBBSID.PadRight(10, " ")
             ProcessSendMessageForRemote(lLogoutMessage)
-            Dim pro As Process = Process.GetCurrentProcess()
-            pro.Kill()
+            Process.GetCurrentProcess().Kill()
         Catch ex As Exception
-            Dim pro As Process = Process.GetCurrentProcess()
-            pro.Kill()
+            Process.GetCurrentProcess().Kill()
         End Try
     End Sub
 
@@ -1630,8 +1608,7 @@ EndFun:
     End Sub
 
     Private Sub btn_download_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_download.Click
-        Dim lOrderno As String = txt_orderno.Text.ToString
-        CustomDownload(lOrderno)
+        CustomDownload(txt_orderno.Text)
         txt_orderno.Text = ""
         Me.Size = New System.Drawing.Size(445, 174)
     End Sub

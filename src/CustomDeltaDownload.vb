@@ -3,7 +3,7 @@ Public Class CustomDeltaDownload
     Dim frmbbsiml As New BBSIML
     Private Sub btn_download_Click(sender As System.Object, e As System.EventArgs) Handles btn_download.Click
         ' Passed as typed and untrimmed; an empty box still calls CustomDownload.
-        strorderno = txt_orderno.Text.ToString()
+        strorderno = txt_orderno.Text
         frmbbsiml.CustomDownload(strorderno)
     End Sub
 End Class

@@ -18,8 +18,6 @@ Public Class ProxySettings
         Me.Close()
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim objCom As New WELRARA.Communication
-
         var_Domain = encrypts(txtdomainname.Text, txtdomainname.Text.Length)
         var_PUserName = encrypts(txt_PUserName.Text, txt_PUserName.Text.Length)
         var_PPassword = encrypts(txt_PPassword.Text, txt_PPassword.Text.Length)
